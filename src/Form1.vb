@@ -52,7 +52,7 @@ Public Class Form1
     Public orgStatus As String = orgData & "\Status.txt"
 
     Private asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly
-    Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.GetName.CodeBase)
+    Private stCurrentDir As String = System.IO.Path.GetDirectoryName(asm.Location)
 
     Public WorkDir As String = stCurrentDir & "\cache"
     Public ForceUpdater As String = stCurrentDir & "\Winfo-ForceUpdate.exe"

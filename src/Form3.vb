@@ -157,7 +157,7 @@ Public Class Form3
         Dim asm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
         ' The config sits beside the executable, e.g. "\Program Files\App\App.exe" gives "\Program
         ' Files\App\App.exe.config".
-        Dim fileName As String = asm.GetName().CodeBase & ".config"
+        Dim fileName As String = asm.Location & ".config"
 
         Try
             Dim xmlDoc As New System.Xml.XmlDocument
@@ -254,7 +254,7 @@ Public Class Form3
     Public Sub LoadSettings()
 
         Dim asm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
-        Dim fileName As String = asm.GetName().CodeBase & ".config"
+        Dim fileName As String = asm.Location & ".config"
 
         Dim xmlDoc As New System.Xml.XmlDocument
         xmlDoc.Load(fileName)

@@ -1,0 +1,118 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>
+''' Starts WisEx as its users do (Form1.Main) on a thread of its own, so that each run gets new
+''' default form instances, and plays a script there as a user would: every message box is
+''' answered (OK where it has only OK, else the next of the given answers) and its text kept;
+''' every step runs in turn once the main window is shown and no box is open. The first failure
+''' ends the run and is thrown again to the test.
+''' </summary>
+Friend NotInheritable Class Program
+
+    Public Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(WisEx.Form1).Assembly.Location)
+    Public Shared ReadOnly Cache As String = Path.Combine(Folder, "cache")
+    Public Shared ReadOnly FeedBase As String = "/Application Data/FeedBase"
+    Public Shared ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(Folder, "../../../../stubs"))
+    Private Shared ReadOnly Config As String = Path.Combine(Folder, "WisEx.exe.config")
+    Private Shared ReadOnly ConfigCopy As String = File.ReadAllText(Config)
+
+    Public Shared ReadOnly Property Form1 As WisEx.Form1
+        Get
+            Return WisEx.My.MyProject.Forms.Form1
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Form2 As WisEx.Form2
+        Get
+            Return WisEx.My.MyProject.Forms.Form2
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Form3 As WisEx.Form3
+        Get
+            Return WisEx.My.MyProject.Forms.Form3
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Lays out the sample feed of stubs/FeedBase where the program reads it, with the program's
+    ''' own settings and, unless asked to keep it, no cache folder.
+    ''' </summary>
+    Public Shared Sub LayOut(Optional ByVal keepCache As Boolean = False)
+        If Directory.Exists(FeedBase) Then Directory.Delete(FeedBase, True)
+        Copy(Path.Combine(Stubs, "FeedBase"), FeedBase)
+        If Not keepCache AndAlso Directory.Exists(Cache) Then Directory.Delete(Cache, True)
+        File.WriteAllText(Config, ConfigCopy)
+    End Sub
+
+    Private Shared Sub Copy(ByVal source As String, ByVal target As String)
+        Directory.CreateDirectory(target)
+        For Each f In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(target, Path.GetFileName(f)))
+        Next
+        For Each d In Directory.GetDirectories(source)
+            Copy(d, Path.Combine(target, Path.GetFileName(d)))
+        Next
+    End Sub
+
+    ''' <summary>Runs the program through the steps; returns the texts of the boxes it showed.</summary>
+    Public Shared Function Run(ByVal answers As DialogResult(), ByVal ParamArray steps As Action()) As List(Of String)
+        Dim boxes As New List(Of String)
+        Dim replies As New Queue(Of DialogResult)(answers)
+        Dim script As New Queue(Of Action)(steps)
+        Dim failure As Exception = Nothing
+        Dim shown As Boolean = False
+        Dim thread As New Thread(CType(
+            Sub()
+                Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+                AddHandler timer.Tick,
+                    Sub()
+                        For Each box As Form In Application.OpenForms
+                            If box.GetType().Name = "MessageBoxForm" Then
+                                If box.DialogResult <> DialogResult.None Then Return
+                                boxes.Add(CStr(Field(box, "msgbox_text")))
+                                If CType(Field(box, "msgbox_buttons"), MessageBoxButtons) = MessageBoxButtons.OK Then
+                                    box.DialogResult = DialogResult.OK
+                                ElseIf replies.Count > 0 Then
+                                    box.DialogResult = replies.Dequeue()
+                                Else
+                                    box.DialogResult = DialogResult.No
+                                End If
+                                Return
+                            End If
+                        Next
+                        If Not shown Then Return
+                        Try
+                            If failure Is Nothing AndAlso script.Count > 0 Then
+                                script.Dequeue()()
+                            ElseIf failure IsNot Nothing OrElse script.Count = 0 Then
+                                timer.Stop()
+                                Application.Exit()
+                            End If
+                        Catch ex As Exception
+                            If failure Is Nothing Then failure = ex
+                        End Try
+                    End Sub
+                AddHandler Form1.Shown, Sub() shown = True
+                timer.Start()
+                Try
+                    WisEx.Form1.Main()
+                Catch ex As Exception
+                    If failure Is Nothing Then failure = ex
+                End Try
+                timer.Dispose()
+            End Sub, ThreadStart))
+        thread.SetApartmentState(ApartmentState.STA)
+        thread.Start()
+        If Not thread.Join(60000) Then Throw New TimeoutException("WisEx did not close")
+        If failure IsNot Nothing Then Throw New Exception("WisEx run failed", failure)
+        Return boxes
+    End Function
+
+    Private Shared Function Field(ByVal target As Object, ByVal name As String) As Object
+        Return target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target)
+    End Function
+
+End Class
