@@ -224,7 +224,7 @@ Public Class Form2
                                     If System.IO.File.Exists(Form1.WorkDir & "\" & filename) Then
                                         ' A Bitmap made from a path keeps that file open while the
                                         ' image is alive.
-                                        Dim img As Object = New Bitmap(Form1.WorkDir & "\" & filename)
+                                        Dim img As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                         PictureBox1.Image = img
                                     Else
                                         PictureBox1.Image = My.Resources.yareyare1
@@ -235,7 +235,7 @@ Public Class Form2
                         Else
                             ' With UseWInfoAgent off, weather items always show the fixed
                             ' Form1.WeatherImg.
-                            Dim imgW As Object = New Bitmap(Form1.WeatherImg)
+                            Dim imgW As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WeatherImg))
                             PictureBox1.Image = imgW
                         End If
                         MenuItem4.Enabled = False
@@ -332,7 +332,7 @@ Public Class Form2
                                 Else
                                     Dim filename As String = System.IO.Path.GetFileName(ImageUrlText1)
                                     If System.IO.File.Exists(Form1.WorkDir & "\" & filename) Then
-                                        Dim img As Object = New Bitmap(Form1.WorkDir & "\" & filename)
+                                        Dim img As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                         PictureBox1.Image = img
                                     ElseIf Form3.UseWInfoAgent Then 'W+INFO更新時のみ
                                         PictureBox1.Image = My.Resources.yareyare1
@@ -382,7 +382,7 @@ Public Class Form2
                                             System.IO.FileMode.Create, System.IO.FileAccess.Write)
                                         fs.Write(img, 0, img.Length)
                                         fs.Close()
-                                        Dim imgw As Object = New Bitmap(Form1.WorkDir & "\" & filename)
+                                        Dim imgw As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                         PictureBox1.Image = imgw
                                         PictFlag = True
                                     End If

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Threading
 Imports System.Windows.Forms
 
@@ -63,7 +64,7 @@ Friend NotInheritable Class Program
         Dim replies As New Queue(Of DialogResult)(answers)
         Dim script As New Queue(Of Action)(steps)
         Dim failure As Exception = Nothing
-        Dim shown As Boolean = False
+        Dim shown As Boolean = False, pending As Boolean = False
         Dim thread As New Thread(CType(
             Sub()
                 Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -83,17 +84,26 @@ Friend NotInheritable Class Program
                                 Return
                             End If
                         Next
-                        If Not shown Then Return
-                        Try
-                            If failure Is Nothing AndAlso script.Count > 0 Then
-                                script.Dequeue()()
-                            ElseIf failure IsNot Nothing OrElse script.Count = 0 Then
-                                timer.Stop()
-                                Application.Exit()
-                            End If
-                        Catch ex As Exception
-                            If failure Is Nothing Then failure = ex
-                        End Try
+                        If Not shown OrElse pending Then Return
+                        If failure Is Nothing AndAlso script.Count > 0 Then
+                            ' Run from the message queue, not from this tick, so that the timer
+                            ' ticks again while the step waits in a modal window.
+                            Dim [step] = script.Dequeue()
+                            pending = True
+                            Form1.BeginInvoke(New MethodInvoker(
+                                Sub()
+                                    pending = False
+                                    Try
+                                        [step]()
+                                    Catch ex As Exception
+                                        If failure Is Nothing Then failure = ex
+                                    End Try
+                                End Sub))
+                        Else
+                            ' The windows are closed one a tick, the last opened first.
+                            Dim open = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+                            If open Is Nothing Then Application.ExitThread() Else open.Close()
+                        End If
                     End Sub
                 AddHandler Form1.Shown, Sub() shown = True
                 timer.Start()
