@@ -1,5 +1,7 @@
 Imports System.IO
 Imports System.Linq
+Imports System.Windows.Forms
+Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>The main window's jobs (Form1), each run from Form1.Main on the sample feed.</summary>
@@ -27,6 +29,59 @@ Public Class MainWindowTests
         Assert.Equal(File.ReadAllBytes(Path.Combine(tmp, "contents.eml")), File.ReadAllBytes(Path.Combine(Program.Cache, "willcom.eml")))
         ' The description is cut to 64 characters before StrConv converts it.
         Assert.Equal("首位攻防 A＆B '決着' 勝率50％" & vbCrLf & "延", status)
+    End Sub
+
+    <Fact>
+    Public Sub TroubleshootingWithoutTmp_OffersTheDeviceResetOrWarns()
+        Program.LayOut()
+        Directory.Delete(Path.Combine(Program.FeedBase, "Tmp"), True)
+        Dim boxes = Program.Run({DialogResult.Yes},
+            Sub()
+                ' The reset goes through the coredll stand-in; with no feed the menus stay off.
+                Assert.False(Program.Form1.ListBox1.Visible)
+                Assert.False(Program.Form1.MenuItem14.Enabled Or Program.Form1.MenuItem4.Enabled Or
+                             Program.Form1.MenuItem9.Enabled Or Program.Form1.MenuItem5.Enabled Or Program.Form1.MenuItem12.Enabled)
+            End Sub)
+        Assert.Equal(2, boxes.Count)
+        Assert.Contains("今すぐ再起動して修復しますか", boxes(1))
+        boxes = Program.Run({DialogResult.No})
+        Assert.Equal("再起動するまで純正W+Infoの記事の更新はできませんのでご注意ください。", boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub UpdateRequest_SetsPushExecAndTellsWhenPendingOrMissing()
+        Program.LayOut()
+        Const FeedBaseKey = "Software\Sharp\FeedBase"
+        Registry.CurrentUser.CreateSubKey(FeedBaseKey).SetValue("PushExec", 0, RegistryValueKind.DWord)
+        Dim boxes = Program.Run({},
+            Sub() Program.Form1.MenuItem4.PerformClick(),
+            Sub()
+                Assert.Equal(1, Registry.CurrentUser.OpenSubKey(FeedBaseKey).GetValue("PushExec"))
+                Assert.Equal("W+Infoを更新します。更新完了までお待ちください", Program.Form1.StatusBar1.Text)
+                Program.Form1.MenuItem4.PerformClick()
+            End Sub,
+            Sub()
+                Registry.CurrentUser.DeleteSubKeyTree(FeedBaseKey)
+                Program.Form1.MenuItem4.PerformClick()
+            End Sub)
+        Assert.Equal({"W+Infoは現在更新待ち状態です。", "そもそも設定が存在しません。"}, boxes.Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub BulkDownload_FetchesTheItemsNotSkippedOrReportsTheNetworkError()
+        Program.LayOut()
+        Dim boxes As List(Of String)
+        Using Program.ServePages()
+            boxes = Program.Run({DialogResult.Yes},
+                Sub() Program.Form1.MenuItem9.PerformClick(),
+                Sub() Assert.Equal("ダウンロード終了", Program.Form1.StatusBar1.Text))
+        End Using
+        Assert.Equal("ダウンロードが完了しました。", boxes.Last())
+        ' Item 1 is weather, 4 matches SkipRegex, 5 has no link and 6 is willcom.
+        Assert.Equal({"2.txt", "3.txt"}, Directory.GetFiles(Program.Cache, "*.txt").Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        Assert.Equal(File.ReadAllBytes(Path.Combine(Program.Stubs, "pages", "article3.html")), File.ReadAllBytes(Path.Combine(Program.Cache, "3.txt")))
+        boxes = Program.Run({DialogResult.Yes}, Sub() Program.Form1.MenuItem9.PerformClick())
+        Assert.StartsWith("ネットワークエラーです:", boxes.Last())
     End Sub
 
 End Class

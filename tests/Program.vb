@@ -58,6 +58,33 @@ Friend NotInheritable Class Program
         Next
     End Sub
 
+    ''' <summary>Serves stubs/pages on 127.0.0.1:8731, where the sample feed's links point.</summary>
+    Public Shared Function ServePages() As Net.HttpListener
+        Dim listener As New Net.HttpListener()
+        listener.Prefixes.Add("http://127.0.0.1:8731/")
+        listener.Start()
+        Dim answer As AsyncCallback = Nothing
+        answer = Sub(result)
+                     Dim context As Net.HttpListenerContext
+                     Try
+                         context = listener.EndGetContext(result)
+                     Catch ex As Exception
+                         Return
+                     End Try
+                     listener.BeginGetContext(answer, Nothing)
+                     Dim page = Path.Combine(Stubs, "pages", Path.GetFileName(context.Request.Url.AbsolutePath))
+                     If File.Exists(page) Then
+                         Dim data = File.ReadAllBytes(page)
+                         context.Response.OutputStream.Write(data, 0, data.Length)
+                     Else
+                         context.Response.StatusCode = 404
+                     End If
+                     context.Response.Close()
+                 End Sub
+        listener.BeginGetContext(answer, Nothing)
+        Return listener
+    End Function
+
     ''' <summary>Runs the program through the steps; returns the texts of the boxes it showed.</summary>
     Public Shared Function Run(ByVal answers As DialogResult(), ByVal ParamArray steps As Action()) As List(Of String)
         Dim boxes As New List(Of String)

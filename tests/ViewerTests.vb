@@ -31,7 +31,7 @@ Public Class ViewerTests
             End Sub,
             Sub()
                 AssertSamePicture(New Bitmap(photo), Program.Form2.PictureBox1.Image)
-                Assert.Equal(New Size(120, 90), Program.Form2.PictureBox1.Image.Size)
+                Assert.Equal(New Size(160, 120), Program.Form2.PictureBox1.Image.Size)
                 ' Item 2's folder FD is not in the store.
                 Program.Form2.ComboBox1.SelectedIndex = 1
             End Sub,
