@@ -272,7 +272,6 @@ Public Class Form1
                         ListBox1.SelectedIndex = ListBox1.SelectedIndex + 1
                     End If
                 End If
-                XcrawlFlag = False
                 e.Handled = True
             Case Keys.Up
                 If XcrawlFlag = False Then
@@ -282,7 +281,6 @@ Public Class Form1
                         ListBox1.SelectedIndex = ListBox1.SelectedIndex - 1
                     End If
                 End If
-                XcrawlFlag = False
                 e.Handled = True
             Case Keys.Right
                 ' With RLChangeFlag set, Right opens the article and Left does nothing.

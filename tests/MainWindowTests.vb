@@ -84,4 +84,27 @@ Public Class MainWindowTests
         Assert.StartsWith("ネットワークエラーです:", boxes.Last())
     End Sub
 
+    <Fact>
+    Public Sub ListKeys_WrapStepJumpAndClampAtBothEnds()
+        Program.LayOut()
+        Program.Configure("RLChangeFlag", "False", "RLScrollAmount", "2", "XcrawlScrollAmount", "3")
+        Dim list = Function() Program.Form1.ListBox1
+        Dim seen As New List(Of Integer)
+        Dim press = Sub(key As Keys)
+                        Program.Press(list(), key)
+                        seen.Add(list().SelectedIndex)
+                    End Sub
+        Program.Run({},
+            Sub()
+                For Each key In {Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.Right, Keys.Right, Keys.Left, Keys.Left, Keys.Left}
+                    press(key)
+                Next
+                ' Key value 131 arms one jump by XcrawlScrollAmount for the next Up or Down.
+                For Each key In {Keys.F20, Keys.Down, Keys.Down, Keys.F20, Keys.Down, Keys.F20, Keys.Up, Keys.F20, Keys.Up}
+                    press(key)
+                Next
+            End Sub)
+        Assert.Equal({5, 0, 0, 2, 4, 5, 3, 1, 0, 0, 3, 4, 4, 5, 5, 2, 2, 0}, seen)
+    End Sub
+
 End Class

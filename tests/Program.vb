@@ -58,6 +58,33 @@ Friend NotInheritable Class Program
         Next
     End Sub
 
+    ''' <summary>Sets keys of the program's settings file, WisEx.exe.config.</summary>
+    Public Shared Sub Configure(ByVal ParamArray keyValues As String())
+        Dim doc As New Xml.XmlDocument()
+        doc.Load(Config)
+        For i = 0 To keyValues.Length - 1 Step 2
+            doc.SelectSingleNode("//add[@key='" & keyValues(i) & "']").Attributes("value").Value = keyValues(i + 1)
+        Next
+        doc.Save(Config)
+    End Sub
+
+    Public Shared Function Setting(ByVal key As String) As String
+        Dim doc As New Xml.XmlDocument()
+        doc.Load(Config)
+        Return doc.SelectSingleNode("//add[@key='" & key & "']").Attributes("value").Value
+    End Function
+
+    ''' <summary>Presses and releases a key on a control, as its window would pass it on.</summary>
+    Public Shared Sub Press(ByVal target As Control, ByVal key As Keys)
+        Raise(target, "OnKeyDown", New KeyEventArgs(key))
+        If key = Keys.Enter Then Raise(target, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+        Raise(target, "OnKeyUp", New KeyEventArgs(key))
+    End Sub
+
+    Private Shared Sub Raise(ByVal target As Control, ByVal name As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
+    End Sub
+
     ''' <summary>Serves stubs/pages on 127.0.0.1:8731, where the sample feed's links point.</summary>
     Public Shared Function ServePages() As Net.HttpListener
         Dim listener As New Net.HttpListener()
