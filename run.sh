@@ -5,7 +5,7 @@
 # the news client's data, its registry key and a server for the article pages.
 set -euo pipefail
 cd "$(dirname "$0")"
-packages="gcc python3 mono-devel libmono-system-windows-forms4.0-cil libmono-i18n-cjk4.0-cil libgdiplus xvfb xauth openbox"
+packages="gcc python3 xdotool mono-devel libmono-system-windows-forms4.0-cil libmono-i18n-cjk4.0-cil libgdiplus xvfb xauth openbox"
 missing=$(for p in $packages; do dpkg -s "$p" >/dev/null 2>&1 || echo "$p"; done)
 if [ -n "$missing" ]; then
   apt-get update -q && DEBIAN_FRONTEND=noninteractive apt-get install -y -q $missing

@@ -107,4 +107,164 @@ Public Class MainWindowTests
         Assert.Equal({5, 0, 0, 2, 4, 5, 3, 1, 0, 0, 3, 4, 4, 5, 5, 2, 2, 0}, seen)
     End Sub
 
+    Private Shared Function Names(ByVal folder As String) As String()
+        Return Directory.GetFiles(folder).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Start_WithANewerFeed_RemovesDownloadsPicturesAndMailsFirst()
+        Program.LayOut()
+        Program.Run({})
+        For Each name In {"2.txt", "photo3.jpg", "a.gif", "b.png", "old.eml", "keep.htm"}
+            File.WriteAllText(Path.Combine(Program.Cache, name), "")
+        Next
+        File.SetLastWriteTime(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), Date.Now.AddMinutes(1))
+        Program.Run({})
+        Assert.Equal({"keep.htm", "w-info.xml", "weather.jpg", "willcom.eml"}, Names(Program.Cache))
+    End Sub
+
+    <Fact>
+    Public Sub AgentModeStart_ReadsTheAgentsFolderOrFallsBackWhenItsFileIsMissing()
+        Program.LayOut()
+        Dim agent = Path.Combine(Path.GetTempPath(), "wisex-agent")
+        If Directory.Exists(agent) Then Directory.Delete(agent, True)
+        Directory.CreateDirectory(agent)
+        Dim feed = Path.Combine(agent, "recv.rss")
+        File.Copy(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), feed)
+        File.SetLastWriteTime(feed, Date.Now)
+        For Each name In {"w-info.xml", "2.txt", "photo3.jpg"}
+            File.WriteAllText(Path.Combine(agent, name), "")
+            File.SetLastWriteTime(Path.Combine(agent, name), Date.Now.AddMinutes(-1))
+        Next
+        Program.Configure("UseWInfoAgent", "True", "WInfoAgentPath", feed)
+        Dim boxes = Program.Run({},
+            Sub()
+                Assert.Equal(6, Program.Form1.ListBox1.Items.Count)
+                Program.Form1.MenuItem4.PerformClick()
+            End Sub)
+        ' In agent mode only the downloads are removed from the agent's folder.
+        Assert.Equal({"photo3.jpg", "recv.rss", "w-info.xml", "weather.jpg", "willcom.eml"}, Names(agent))
+        Assert.Equal(File.ReadAllBytes(feed), File.ReadAllBytes(Path.Combine(agent, "w-info.xml")))
+        Assert.Equal({"W+Info Agentを利用している場合は、直接実行することで記事を取得できます。"}, boxes.Skip(1))
+        Assert.False(File.Exists(Path.Combine(Program.Cache, "w-info.xml")))
+
+        File.Delete(feed)
+        boxes = Program.Run({}, Sub() Assert.Equal(6, Program.Form1.ListBox1.Items.Count))
+        Assert.Contains("W+Infoの記事ファイルが見つかりませんでした。", boxes.Single())
+        Assert.True(File.Exists(Path.Combine(Program.Cache, "w-info.xml")))
+    End Sub
+
+    <Fact>
+    Public Sub TroubleshootingWithoutTheFeed_RequestsAnUpdateAndExits()
+        Program.LayOut()
+        File.Delete(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"))
+        Registry.CurrentUser.CreateSubKey("Software\Sharp\FeedBase").SetValue("PushExec", 0, RegistryValueKind.DWord)
+        ' Mono may end Form1.Main with an exception when Form1_Load calls Application.Exit.
+        Record.Exception(Sub() Program.Run({DialogResult.Yes}))
+        Assert.True(Program.EndedByItself)
+        Assert.Equal(1, Registry.CurrentUser.OpenSubKey("Software\Sharp\FeedBase").GetValue("PushExec"))
+        Assert.Equal("更新が終わってから改めて起動しなおしてください。", Program.Boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub TroubleshootingABrokenFeed_CutsItAtTheHttpLineOrWarns()
+        Program.LayOut()
+        Dim feed = Path.Combine(Program.FeedBase, "Tmp", "recv.rss")
+        Dim good = File.ReadAllBytes(feed)
+        File.AppendAllText(feed, "HTTP/1.0 500 Internal Server Error" & vbCrLf)
+        Dim count = 0
+        Dim boxes = Program.Run({DialogResult.Yes}, Sub() count = Program.Form1.ListBox1.Items.Count)
+        Assert.Equal(6, count)
+        Assert.Contains("暫定的に修復して表示しますか", boxes(1))
+        Assert.Equal(good, File.ReadAllBytes(Path.Combine(Program.Cache, "w-info.xml")))
+
+        Program.LayOut()
+        File.AppendAllText(feed, "HTTP/1.0 500 Internal Server Error" & vbCrLf)
+        ' Form1_Load then selects item 0 of the empty list, which ends Form1.Main with an exception.
+        Record.Exception(Sub() Program.Run({DialogResult.No}))
+        Assert.StartsWith("修復をしないと記事の取得はできません。", Program.Boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub NewerFeedOnActivation_RemovesDownloadsAndReloadsTheList()
+        Program.LayOut()
+        Dim boxes = Program.Run({DialogResult.Yes},
+            Sub()
+                File.WriteAllText(Path.Combine(Program.Cache, "2.txt"), "")
+                File.SetLastWriteTime(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), Date.Now.AddMinutes(1))
+                ' The version box takes the focus; then the main window is activated again.
+                Program.Form1.MenuItem8.PerformClick()
+            End Sub,
+            Sub() Program.Click(Program.Form1.StatusBar1),
+            Sub()
+                Program.WaitFor(Program.Form1.ListBox1.SelectedIndex = 1)
+                Assert.Equal(6, Program.Form1.ListBox1.Items.Count)
+                Assert.Equal(6, Program.Form2.ComboBox1.Items.Count)
+            End Sub)
+        Assert.Equal("W+Info Snatcher Ex: 1.9.2.0 beta", boxes(1))
+        Assert.Contains("最新の記事が見つかりました。", boxes(2))
+        Assert.False(File.Exists(Path.Combine(Program.Cache, "2.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub OpenArticle_ByMenuEnterOrRightShowsTheViewerAtTheSelectedItem()
+        Program.LayOut()
+        Dim labels As New List(Of String)
+        Dim close = Sub()
+                        labels.Add(Program.Form2.Label1.Text)
+                        Program.Form2.MenuItem1.PerformClick()
+                    End Sub
+        Program.Run({},
+            Sub()
+                Program.Form1.ListBox1.SelectedIndex = 2
+                Program.Form1.MenuItem14.PerformClick()
+            End Sub,
+            close,
+            Sub() Program.Press(Program.Form1.ListBox1, Keys.Enter),
+            close,
+            Sub() Program.Press(Program.Form1.ListBox1, Keys.Right),
+            close)
+        Assert.Equal({"[ 3 / 6 ]", "[ 3 / 6 ]", "[ 3 / 6 ]"}, labels)
+    End Sub
+
+    <Fact>
+    Public Sub Maintenance_ReloadsTheListDeletesDownloadsOrTheWorkFolder()
+        Program.LayOut()
+        Dim boxes = Program.Run({DialogResult.Yes, DialogResult.Yes},
+            Sub()
+                Program.Form1.MenuItem5.PerformClick()
+                Assert.Equal(6, Program.Form1.ListBox1.Items.Count)
+                Assert.Equal(6, Program.Form2.ComboBox1.Items.Count)
+                Assert.Equal("記事一覧を再取得しています...", Program.Form1.StatusBar1.Text)
+                File.WriteAllText(Path.Combine(Program.Cache, "2.txt"), "")
+                Program.Form1.MenuItem12.PerformClick()
+                Assert.Equal({"w-info.xml", "weather.jpg", "willcom.eml"}, Names(Program.Cache))
+                Program.Form1.MenuItem11.PerformClick()
+            End Sub)
+        Assert.True(Program.EndedByItself)
+        Assert.False(Directory.Exists(Program.Cache))
+        Assert.StartsWith("アプリケーションを終了します。", boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub Help_HandsOnTheReadmeBesideWisExAndShowsTheVersion()
+        Program.LayOut()
+        Dim boxes = Program.Run({},
+            Sub()
+                Assert.Equal(Path.Combine(Program.Folder, "readme.txt"), Path.GetFullPath(Program.Form1.ReadmePass))
+                Assert.True(File.Exists(Program.Form1.ReadmePass))
+                ' Mono hands no document to the desktop: the program's part ends at the hand-off.
+                Assert.Throws(Of System.ComponentModel.Win32Exception)(Sub() Program.Form1.MenuItem7.PerformClick())
+                Program.Form1.MenuItem8.PerformClick()
+            End Sub)
+        Assert.Equal("W+Info Snatcher Ex: 1.9.2.0 beta", boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub Exit_ClosesTheProgram()
+        Program.LayOut()
+        Program.Run({}, Sub() Program.Form1.MenuItem1.PerformClick())
+        Assert.True(Program.EndedByItself)
+    End Sub
+
 End Class

@@ -81,6 +81,12 @@ Friend NotInheritable Class Program
         Raise(target, "OnKeyUp", New KeyEventArgs(key))
     End Sub
 
+    ''' <summary>Clicks the middle of a control with the X server's pointer, as a user would.</summary>
+    Public Shared Sub Click(ByVal target As Control)
+        Dim p = target.PointToScreen(New Drawing.Point(target.Width \ 2, target.Height \ 2))
+        Process.Start("xdotool", "mousemove " & p.X & " " & p.Y & " click 1").WaitForExit()
+    End Sub
+
     Private Shared Sub Raise(ByVal target As Control, ByVal name As String, ByVal e As EventArgs)
         GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
     End Sub
@@ -112,13 +118,20 @@ Friend NotInheritable Class Program
         Return listener
     End Function
 
+    ''' <summary>The texts of the boxes that the last run showed.</summary>
+    Public Shared Boxes As List(Of String)
+
+    ''' <summary>Whether the last run's program ended before the test closed its windows.</summary>
+    Public Shared EndedByItself As Boolean
+
     ''' <summary>Runs the program through the steps; returns the texts of the boxes it showed.</summary>
     Public Shared Function Run(ByVal answers As DialogResult(), ByVal ParamArray steps As Action()) As List(Of String)
-        Dim boxes As New List(Of String)
+        Dim shownBoxes As New List(Of String)
+        Boxes = shownBoxes
         Dim replies As New Queue(Of DialogResult)(answers)
-        Dim script As New Queue(Of Action)(steps)
+        Dim position = 0, tries = 0
         Dim failure As Exception = Nothing
-        Dim shown As Boolean = False, pending As Boolean = False
+        Dim shown As Boolean = False, pending As Boolean = False, closing As Boolean = False
         Dim thread As New Thread(CType(
             Sub()
                 Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -127,7 +140,7 @@ Friend NotInheritable Class Program
                         For Each box As Form In Application.OpenForms
                             If box.GetType().Name = "MessageBoxForm" Then
                                 If box.DialogResult <> DialogResult.None Then Return
-                                boxes.Add(CStr(Field(box, "msgbox_text")))
+                                shownBoxes.Add(CStr(Field(box, "msgbox_text")))
                                 If CType(Field(box, "msgbox_buttons"), MessageBoxButtons) = MessageBoxButtons.OK Then
                                     box.DialogResult = DialogResult.OK
                                 ElseIf replies.Count > 0 Then
@@ -139,22 +152,28 @@ Friend NotInheritable Class Program
                             End If
                         Next
                         If Not shown OrElse pending Then Return
-                        If failure Is Nothing AndAlso script.Count > 0 Then
+                        If failure Is Nothing AndAlso position < steps.Length Then
                             ' Run from the message queue, not from this tick, so that the timer
                             ' ticks again while the step waits in a modal window.
-                            Dim [step] = script.Dequeue()
+                            Dim [step] = steps(position)
+                            position += 1
                             pending = True
                             Form1.BeginInvoke(New MethodInvoker(
                                 Sub()
                                     pending = False
                                     Try
                                         [step]()
+                                        tries = 0
+                                    Catch ex As NotYet When tries < 30
+                                        tries += 1
+                                        position -= 1
                                     Catch ex As Exception
                                         If failure Is Nothing Then failure = ex
                                     End Try
                                 End Sub))
                         Else
                             ' The windows are closed one a tick, the last opened first.
+                            closing = True
                             Dim open = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
                             If open Is Nothing Then Application.ExitThread() Else open.Close()
                         End If
@@ -166,14 +185,24 @@ Friend NotInheritable Class Program
                 Catch ex As Exception
                     If failure Is Nothing Then failure = ex
                 End Try
+                EndedByItself = Not closing
                 timer.Dispose()
             End Sub, ThreadStart))
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
         If Not thread.Join(60000) Then Throw New TimeoutException("WisEx did not close")
         If failure IsNot Nothing Then Throw New Exception("WisEx run failed", failure)
-        Return boxes
+        Return shownBoxes
     End Function
+
+    ''' <summary>Lets a step wait, a tick at a time for up to 3 s, until the program has done something.</summary>
+    Public Shared Sub WaitFor(ByVal condition As Boolean)
+        If Not condition Then Throw New NotYet()
+    End Sub
+
+    Private Class NotYet
+        Inherits Exception
+    End Class
 
     Private Shared Function Field(ByVal target As Object, ByVal name As String) As Object
         Return target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target)
