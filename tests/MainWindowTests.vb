@@ -192,8 +192,8 @@ Public Class MainWindowTests
             Sub()
                 File.WriteAllText(Path.Combine(Program.Cache, "2.txt"), "")
                 File.SetLastWriteTime(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), Date.Now.AddMinutes(1))
-                ' The version box takes the focus; then the main window is activated again.
-                Program.Form1.MenuItem8.PerformClick()
+                ' The user clicks the desktop, then the main window again.
+                Process.Start("xdotool", "mousemove 1000 750 click 1").WaitForExit()
             End Sub,
             Sub() Program.Click(Program.Form1.StatusBar1),
             Sub()
@@ -201,8 +201,7 @@ Public Class MainWindowTests
                 Assert.Equal(6, Program.Form1.ListBox1.Items.Count)
                 Assert.Equal(6, Program.Form2.ComboBox1.Items.Count)
             End Sub)
-        Assert.Equal("W+Info Snatcher Ex: 1.9.2.0 beta", boxes(1))
-        Assert.Contains("最新の記事が見つかりました。", boxes(2))
+        Assert.Contains("最新の記事が見つかりました。", boxes.Last())
         Assert.False(File.Exists(Path.Combine(Program.Cache, "2.txt")))
     End Sub
 

@@ -15,9 +15,9 @@ Friend NotInheritable Class Program
     Public Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(WisEx.Form1).Assembly.Location)
     Public Shared ReadOnly Cache As String = Path.Combine(Folder, "cache")
     Public Shared ReadOnly FeedBase As String = "/Application Data/FeedBase"
-    Public Shared ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(Folder, "../../../../stubs"))
+    Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(Folder, "../../../.."))
+    Public Shared ReadOnly Stubs As String = Path.Combine(Root, "stubs")
     Private Shared ReadOnly Config As String = Path.Combine(Folder, "WisEx.exe.config")
-    Private Shared ReadOnly ConfigCopy As String = File.ReadAllText(Config)
 
     Public Shared ReadOnly Property Form1 As WisEx.Form1
         Get
@@ -39,13 +39,13 @@ Friend NotInheritable Class Program
 
     ''' <summary>
     ''' Lays out the sample feed of stubs/FeedBase where the program reads it, with the program's
-    ''' own settings and, unless asked to keep it, no cache folder.
+    ''' own settings and no cache folder.
     ''' </summary>
-    Public Shared Sub LayOut(Optional ByVal keepCache As Boolean = False)
+    Public Shared Sub LayOut()
         If Directory.Exists(FeedBase) Then Directory.Delete(FeedBase, True)
         Copy(Path.Combine(Stubs, "FeedBase"), FeedBase)
-        If Not keepCache AndAlso Directory.Exists(Cache) Then Directory.Delete(Cache, True)
-        File.WriteAllText(Config, ConfigCopy)
+        If Directory.Exists(Cache) Then Directory.Delete(Cache, True)
+        File.Copy(Path.Combine(Root, "src", "App.config"), Config, True)
     End Sub
 
     Private Shared Sub Copy(ByVal source As String, ByVal target As String)
@@ -187,6 +187,10 @@ Friend NotInheritable Class Program
                 End Try
                 EndedByItself = Not closing
                 timer.Dispose()
+                ' The viewer and the settings are only hidden; their windows go with this run.
+                Form2.Dispose()
+                Form3.Dispose()
+                Application.DoEvents()
             End Sub, ThreadStart))
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
@@ -196,12 +200,16 @@ Friend NotInheritable Class Program
     End Function
 
     ''' <summary>Lets a step wait, a tick at a time for up to 3 s, until the program has done something.</summary>
-    Public Shared Sub WaitFor(ByVal condition As Boolean)
-        If Not condition Then Throw New NotYet()
+    Public Shared Sub WaitFor(ByVal condition As Boolean, <Runtime.CompilerServices.CallerLineNumber> Optional ByVal line As Integer = 0)
+        If Not condition Then Throw New NotYet("still waiting at line " & line)
     End Sub
 
     Private Class NotYet
         Inherits Exception
+
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
     End Class
 
     Private Shared Function Field(ByVal target As Object, ByVal name As String) As Object
