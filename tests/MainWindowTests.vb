@@ -126,17 +126,12 @@ Public Class MainWindowTests
     <Fact>
     Public Sub AgentModeStart_ReadsTheAgentsFolderOrFallsBackWhenItsFileIsMissing()
         Program.LayOut()
-        Dim agent = Path.Combine(Path.GetTempPath(), "wisex-agent")
-        If Directory.Exists(agent) Then Directory.Delete(agent, True)
-        Directory.CreateDirectory(agent)
+        Dim agent = Program.LayOutAgent()
         Dim feed = Path.Combine(agent, "recv.rss")
-        File.Copy(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), feed)
-        File.SetLastWriteTime(feed, Date.Now)
         For Each name In {"w-info.xml", "2.txt", "photo3.jpg"}
             File.WriteAllText(Path.Combine(agent, name), "")
             File.SetLastWriteTime(Path.Combine(agent, name), Date.Now.AddMinutes(-1))
         Next
-        Program.Configure("UseWInfoAgent", "True", "WInfoAgentPath", feed)
         Dim boxes = Program.Run({},
             Sub()
                 Assert.Equal(6, Program.Form1.ListBox1.Items.Count)

@@ -48,6 +48,18 @@ Friend NotInheritable Class Program
         File.Copy(Path.Combine(Root, "src", "App.config"), Config, True)
     End Sub
 
+    ''' <summary>Puts a copy of the sample feed into an agent's folder and turns agent mode on for it.</summary>
+    Public Shared Function LayOutAgent() As String
+        Dim agent = Path.Combine(Path.GetTempPath(), "wisex-agent")
+        If Directory.Exists(agent) Then Directory.Delete(agent, True)
+        Directory.CreateDirectory(agent)
+        Dim feed = Path.Combine(agent, "recv.rss")
+        File.Copy(Path.Combine(FeedBase, "Tmp", "recv.rss"), feed)
+        File.SetLastWriteTime(feed, Date.Now)
+        Configure("UseWInfoAgent", "True", "WInfoAgentPath", feed)
+        Return agent
+    End Function
+
     Private Shared Sub Copy(ByVal source As String, ByVal target As String)
         Directory.CreateDirectory(target)
         For Each f In Directory.GetFiles(source)

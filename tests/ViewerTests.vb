@@ -204,4 +204,37 @@ Public Class ViewerTests
             Sub() Program.WaitFor(Program.Form1.ListBox1.SelectedIndex = 2))
     End Sub
 
+    <Fact>
+    Public Sub ShowAnItem_FindsItsPictureInTheDataStoreFolderPastFF()
+        Program.LayOut()
+        Dim data = Path.Combine(Program.FeedBase, "Accounts", "Server", "Storage", "DATA")
+        ' Item 3 with current F0 and last F2: F0 - (F2 - 3 + 1) + 100 = 100, folder 00.
+        File.WriteAllText(Path.Combine(data, "Status.txt"), "01F0 F2")
+        Directory.Move(Path.Combine(data, "FE"), Path.Combine(data, "00"))
+        Program.Run({}, Open(2), Sub() Assert.Equal(New Size(160, 120), Program.Form2.PictureBox1.Image.Size))
+        Assert.True(File.Exists(Cached("photo3.jpg")))
+    End Sub
+
+    <Fact>
+    Public Sub ShowAnItem_InAgentMode_TakesThePictureAndMailFromTheAgentsFolder()
+        Program.LayOut()
+        Dim agent = Program.LayOutAgent()
+        Using small As New Bitmap(64, 48)
+            small.Save(Path.Combine(agent, "weather_small.jpg"), Imaging.ImageFormat.Jpeg)
+        End Using
+        File.WriteAllText(Path.Combine(agent, "contents.eml"), "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN""><p>Agent</p>")
+        Program.Configure("UnuseIEComponent", "False")
+        Program.Run({}, Open(0),
+            Sub()
+                Assert.Equal(New Size(64, 48), Program.Form2.PictureBox1.Image.Size)
+                File.Delete(Path.Combine(agent, "weather_small.jpg"))
+                Program.Form2.ComboBox1.SelectedIndex = 5
+            End Sub,
+            Sub()
+                Assert.Equal("<p>Agent</p>", File.ReadAllText(Path.Combine(agent, "contents.eht")))
+                Program.Form2.ComboBox1.SelectedIndex = 0
+            End Sub,
+            Sub() AssertSamePicture(WisEx.My.Resources.yareyare1, Program.Form2.PictureBox1.Image))
+    End Sub
+
 End Class
