@@ -78,7 +78,7 @@ Public Class MainWindowTests
         End Using
         Assert.Equal("ダウンロードが完了しました。", boxes.Last())
         ' Item 1 is weather, 4 matches SkipRegex, 5 has no link and 6 is willcom.
-        Assert.Equal({"2.txt", "3.txt"}, Directory.GetFiles(Program.Cache, "*.txt").Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+        Assert.Equal({"2.txt", "3.txt"}, Names(Program.Cache).Where(Function(n) n.EndsWith(".txt")))
         Assert.Equal(File.ReadAllBytes(Path.Combine(Program.Stubs, "pages", "article3.html")), File.ReadAllBytes(Path.Combine(Program.Cache, "3.txt")))
         boxes = Program.Run({DialogResult.Yes}, Sub() Program.Form1.MenuItem9.PerformClick())
         Assert.StartsWith("ネットワークエラーです:", boxes.Last())
