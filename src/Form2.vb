@@ -447,6 +447,7 @@ Public Class Form2
             End If
 
             Dim infotime As System.Xml.XmlNodeList
+            link = Nothing
             infotime = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/pubDate")
             For Each node In infotime
                 link = node.InnerText

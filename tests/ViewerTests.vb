@@ -70,8 +70,11 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
-    Public Sub ShowAnItem_WithADownloadedFile_ShowsItsFirstTextLineOrSaysUnsupported()
+    Public Sub ShowAnItem_WithADownloadedFileOrNoDate_ShowsItsFirstTextLineOrSaysWhatIsMissing()
         Program.LayOut()
+        ' Item 4 loses its date.
+        Dim feed = Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), sjis = System.Text.Encoding.GetEncoding(932)
+        File.WriteAllText(feed, File.ReadAllText(feed, sjis).Replace("<pubDate>2026/12/15 08:00</pubDate>", ""), sjis)
         Program.Run({})
         File.WriteAllLines(Cached("3.txt"), {"<html>", "  <h1>見出し</h1>", vbTab & "字下げ", "", "本文<br>二行目", "後続"}, System.Text.Encoding.GetEncoding(932))
         File.WriteAllText(Cached("1.txt"), "<p>天気</p>")
@@ -90,6 +93,9 @@ Public Class ViewerTests
                 Assert.Equal(File.ReadAllBytes(Cached("3.txt")), File.ReadAllBytes(Cached("dlcache.htm")))
                 Program.Form2.ComboBox1.SelectedIndex = 0
                 Assert.Equal("未対応の記事", Program.Form2.Label2.Text)
+                Assert.False(Program.Form2.MenuItem4.Enabled)
+                Program.Form2.ComboBox1.SelectedIndex = 3
+                Assert.EndsWith(vbCrLf & vbCrLf & "(更新日時情報なし)", Program.Form2.TextBox1.Text)
                 Assert.False(Program.Form2.MenuItem4.Enabled)
             End Sub)
     End Sub
