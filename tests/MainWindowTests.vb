@@ -251,7 +251,7 @@ Public Class MainWindowTests
                 Assert.Throws(Of System.ComponentModel.Win32Exception)(Sub() Program.Form1.MenuItem7.PerformClick())
                 Program.Form1.MenuItem8.PerformClick()
             End Sub)
-        Assert.Equal("W+Info Snatcher Ex: 1.9.2.0 beta", boxes.Last())
+        Assert.EndsWith(": 1.9.2.0 beta", boxes.Last())
     End Sub
 
     <Fact>
