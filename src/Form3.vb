@@ -249,7 +249,8 @@ Public Class Form3
 
     ''' <summary>
     ''' Reads every known key back into the fields, relying on implicit string conversion: "11"
-    ''' becomes 11, "True" becomes True. Any failure propagates to the caller.
+    ''' becomes 11, "True" becomes True. A failure is reported; fields not read by then keep their
+    ''' values.
     ''' </summary>
     Public Sub LoadSettings()
 
@@ -257,78 +258,86 @@ Public Class Form3
         Dim fileName As String = asm.Location & ".config"
 
         Dim xmlDoc As New System.Xml.XmlDocument
-        xmlDoc.Load(fileName)
+        Try
+            xmlDoc.Load(fileName)
 
-        Dim xmlNode_child As System.Xml.XmlNode
-        Dim xmlNode_root As Xml.XmlNode = xmlDoc("configuration")("appSettings")
-        For Each xmlNode_child In xmlDoc("configuration")("appSettings")
-            If xmlNode_child.Name = "add" Then
+            Dim xmlNode_child As System.Xml.XmlNode
+            Dim xmlNode_root As Xml.XmlNode = xmlDoc("configuration")("appSettings")
+            For Each xmlNode_child In xmlDoc("configuration")("appSettings")
+                If xmlNode_child.Name = "add" Then
 
-                Select Case xmlNode_child.Attributes.GetNamedItem("key").Value
+                    Select Case xmlNode_child.Attributes.GetNamedItem("key").Value
 
-                    Case "FontSelectNumber"
+                        Case "FontSelectNumber"
 
-                        FontSelectNumber = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            FontSelectNumber = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "FontSelectFamily"
+                        Case "FontSelectFamily"
 
-                        FontSelectFamily = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            FontSelectFamily = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "FontSize1"
+                        Case "FontSize1"
 
-                        FontSize1 = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            FontSize1 = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "FontSize2"
+                        Case "FontSize2"
 
-                        FontSize2 = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            FontSize2 = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "XcrawlScrollFlag"
+                        Case "XcrawlScrollFlag"
 
-                        XcrawlScrollFlag = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            XcrawlScrollFlag = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "XcrawlScrollAmount"
+                        Case "XcrawlScrollAmount"
 
-                        XcrawlScrollAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            XcrawlScrollAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "RLChangeFlag"
+                        Case "RLChangeFlag"
 
-                        RLChangeFlag = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            RLChangeFlag = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "RLScrollAmount"
+                        Case "RLScrollAmount"
 
-                        RLScrollAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            RLScrollAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "DescriptionAmount"
+                        Case "DescriptionAmount"
 
-                        DescriptionAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            DescriptionAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "DescriptionXcrawlAmount"
+                        Case "DescriptionXcrawlAmount"
 
-                        DescriptionXcrawlAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            DescriptionXcrawlAmount = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "AutoDisconnect"
+                        Case "AutoDisconnect"
 
-                        AutoDisconnect = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            AutoDisconnect = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "SkipRegex"
+                        Case "SkipRegex"
 
-                        SkipRegex = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            SkipRegex = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "UnuseIEComponent"
+                        Case "UnuseIEComponent"
 
-                        UnuseIEComponent = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            UnuseIEComponent = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "UseWInfoAgent"
+                        Case "UseWInfoAgent"
 
-                        UseWInfoAgent = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            UseWInfoAgent = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                    Case "WInfoAgentPath"
+                        Case "WInfoAgentPath"
 
-                        WInfoAgentPath = xmlNode_child.Attributes.GetNamedItem("value").Value
+                            WInfoAgentPath = xmlNode_child.Attributes.GetNamedItem("value").Value
 
-                End Select
-            End If
-        Next
+                    End Select
+                End If
+            Next
+
+        Catch ex As Exception
+
+            ' As in SaveSettings, a failure is reported. The fonts are still applied below.
+            MessageBox.Show("致命的なエラーが発生しました:" & ex.Message, "おしらせ", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1)
+
+        End Try
 
         ' The first size applies to Form1's list and status bar, the second to Form2's combo box
         ' and text box.

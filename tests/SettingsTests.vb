@@ -78,6 +78,19 @@ Public Class SettingsTests
         Assert.Equal({"9", "11", "False", "False", agentFile, ".*(スポニチ|総合運|今日は何の日|各種指標).*"},
                      {Program.Setting("FontSize1"), Program.Setting("FontSize2"), Program.Setting("XcrawlScrollFlag"),
                       Program.Setting("RLChangeFlag"), Program.Setting("WInfoAgentPath"), Program.Setting("SkipRegex")})
+
+        ' Without the settings file, saving and reading back each say so; the fonts still apply.
+        boxes = Program.Run({},
+            Sub()
+                File.Delete(Path.Combine(Program.Folder, "WisEx.exe.config"))
+                Program.Form1.MenuItem6.PerformClick()
+            End Sub,
+            Sub()
+                form3().NumericUpDown1.Value = 7
+                form3().MenuItem1.PerformClick()
+            End Sub,
+            Sub() Assert.Equal(7, Program.Form1.ListBox1.Font.Size))
+        Assert.Equal(2, boxes.Where(Function(box) box.StartsWith("致命的なエラーが発生しました:")).Count())
     End Sub
 
 End Class
