@@ -250,7 +250,9 @@ Public Class Form1
                         Next
                     End If
                     RegetTitle()
-                    ListBox1.SelectedIndex = 1
+                    If ListBox1.Items.Count > 0 Then
+                        ListBox1.SelectedIndex = 0
+                    End If
                 End If
                 ' Reattached whichever answer was given, so the check runs again on the next
                 ' activation.

@@ -185,6 +185,7 @@ Public Class MainWindowTests
         Program.LayOut()
         Dim boxes = Program.Run({DialogResult.Yes},
             Sub()
+                Program.Form1.ListBox1.SelectedIndex = 2
                 File.WriteAllText(Path.Combine(Program.Cache, "2.txt"), "")
                 File.SetLastWriteTime(Path.Combine(Program.FeedBase, "Tmp", "recv.rss"), Date.Now.AddMinutes(1))
                 ' The user clicks the desktop, then the main window again.
@@ -192,7 +193,8 @@ Public Class MainWindowTests
             End Sub,
             Sub() Program.Click(Program.Form1.StatusBar1),
             Sub()
-                Program.WaitFor(Program.Form1.ListBox1.SelectedIndex = 1)
+                ' The reloaded list starts again at its first item.
+                Program.WaitFor(Program.Form1.ListBox1.SelectedIndex = 0)
                 Assert.Equal(6, Program.Form1.ListBox1.Items.Count)
                 Assert.Equal(6, Program.Form2.ComboBox1.Items.Count)
             End Sub)
