@@ -682,8 +682,9 @@ Public Class Form1
        "設定は残りますが、設定した内容は一時的にデフォルトに戻されます。" & vbLf & _
        "本当に実行してもよろしいですか？", "おしらせ", _
        MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-            ' Deletes WorkDir recursively. In agent mode WorkDir is the agent's own folder.
-            System.IO.Directory.Delete(WorkDir, True)
+            ' Deletes the cache folder beside the program, never the agent's own folder that
+            ' WorkDir names in agent mode.
+            System.IO.Directory.Delete(stCurrentDir & "\cache", True)
             MessageBox.Show("アプリケーションを終了します。" & vbLf & _
            "今後このソフトが不要な場合は、別途アンインストールしてください。", "おしらせ", _
            MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)

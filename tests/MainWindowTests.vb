@@ -240,6 +240,12 @@ Public Class MainWindowTests
         Assert.True(Program.EndedByItself)
         Assert.False(Directory.Exists(Program.Cache))
         Assert.StartsWith("アプリケーションを終了します。", boxes.Last())
+
+        ' In agent mode the clean-up leaves the agent's own folder alone.
+        Dim agent = Program.LayOutAgent()
+        Program.Run({DialogResult.Yes}, Sub() Program.Form1.MenuItem11.PerformClick())
+        Assert.False(Directory.Exists(Program.Cache))
+        Assert.True(File.Exists(Path.Combine(agent, "recv.rss")))
     End Sub
 
     <Fact>
