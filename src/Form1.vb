@@ -202,8 +202,11 @@ Public Class Form1
         Else
             ReadXmlTitle(XmlPass)
             ListBox1.Focus()
-            ' Setting the index raises SelectedIndexChanged, which fills the status bar.
-            ListBox1.SelectedIndex = 0
+            ' Setting the index raises SelectedIndexChanged, which fills the status bar. A feed
+            ' that could not be read leaves the list empty, with nothing to select.
+            If ListBox1.Items.Count > 0 Then
+                ListBox1.SelectedIndex = 0
+            End If
         End If
 
         AddHandler Me.Activated, New System.EventHandler(AddressOf Me.Form1_Activated)
@@ -262,6 +265,10 @@ Public Class Form1
     End Sub
 
     Private Sub ListBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyDown
+        ' A feed that could not be read leaves the list empty, with nothing to move to.
+        If ListBox1.Items.Count = 0 Then
+            Exit Sub
+        End If
         Select Case e.KeyCode
             Case Keys.Down
                 If XcrawlFlag = False Then
@@ -316,6 +323,10 @@ Public Class Form1
     End Sub
 
     Private Sub ListBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListBox1.KeyUp
+        ' A feed that could not be read leaves the list empty, with nothing to move to.
+        If ListBox1.Items.Count = 0 Then
+            Exit Sub
+        End If
         Select Case e.KeyCode
             Case Keys.Down
                 ' The matching KeyDown skipped its step, so the whole jump happens here on
@@ -399,9 +410,15 @@ Public Class Form1
                 MessageBox.Show("記事を修復してみました。" & _
                "正確な記事を表示する為には、メニューからW+Infoを更新してください。", _
                "W+Infoトラブルシュータ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                ' If this second Load fails, the exception is not caught by the sibling Catch
-                ' below and propagates to the caller.
-                doc.Load(RssPass)
+                ' A file that the cut does not make well-formed is not listed.
+                Try
+                    doc.Load(RssPass)
+                Catch ex2 As System.Xml.XmlException
+                    MessageBox.Show("修復をしないと記事の取得はできません。" & vbLf & _
+                   "W+Infoを更新してみてください。", "W+Infoトラブルシュータ", _
+                   MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                    Exit Sub
+                End Try
             Else
                 MessageBox.Show("修復をしないと記事の取得はできません。" & vbLf & _
                "W+Infoを更新してみてください。", "W+Infoトラブルシュータ", _
@@ -483,7 +500,9 @@ Public Class Form1
         System.IO.File.Copy(orgContent, Content, True)
         ReadXmlTitle(XmlPass)
         ListBox1.Focus()
-        ListBox1.SelectedIndex = 0
+        If ListBox1.Items.Count > 0 Then
+            ListBox1.SelectedIndex = 0
+        End If
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click

@@ -173,11 +173,21 @@ Public Class MainWindowTests
         Assert.Contains("暫定的に修復して表示しますか", boxes(1))
         Assert.Equal(good, File.ReadAllBytes(Path.Combine(Program.Cache, "w-info.xml")))
 
-        Program.LayOut()
-        File.AppendAllText(feed, "HTTP/1.0 500 Internal Server Error" & vbCrLf)
-        ' Form1_Load then selects item 0 of the empty list, which ends Form1.Main with an exception.
-        Record.Exception(Sub() Program.Run({DialogResult.No}))
-        Assert.StartsWith("修復をしないと記事の取得はできません。", Program.Boxes.Last())
+        ' Declined, or cut and still not well-formed: the program runs on with an empty list,
+        ' where the list keys have nothing to move to.
+        For Each answer In {DialogResult.No, DialogResult.Yes}
+            Program.LayOut()
+            File.WriteAllBytes(feed, good.Take(good.Length - 100).ToArray())
+            boxes = Program.Run({answer},
+                Sub()
+                    count = Program.Form1.ListBox1.Items.Count
+                    For Each key In {Keys.Down, Keys.Up, Keys.F20, Keys.Up}
+                        Program.Press(Program.Form1.ListBox1, key)
+                    Next
+                End Sub)
+            Assert.Equal(0, count)
+            Assert.StartsWith("修復をしないと記事の取得はできません。", boxes.Last())
+        Next
     End Sub
 
     <Fact>
