@@ -357,10 +357,11 @@ Public Class Form1
         End Select
         Select Case e.KeyValue
             Case 131
-                ' Unlike KeyDown, this arms the flag regardless of XcrawlScrollFlag. Timer1 limits
-                ' the window to 500 ms.
-                XcrawlFlag = True
-                Timer1.Enabled = True
+                ' As in KeyDown, only with XcrawlScrollFlag. Timer1 limits the window to 500 ms.
+                If Form3.XcrawlScrollFlag = True Then
+                    XcrawlFlag = True
+                    Timer1.Enabled = True
+                End If
                 e.Handled = True
         End Select
     End Sub
@@ -487,6 +488,7 @@ Public Class Form1
         Else
             Reg.SetValue("PushExec", 1, RegistryValueKind.DWord)
         End If
+        Reg.Close()
     End Sub
 
     Private Sub RegetTitle()

@@ -278,9 +278,9 @@ Public Class Form2
                         ary = Split(eml, "<!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0 Transitional//EN"">", , vbTextCompare)
                         Dim sb As New System.Text.StringBuilder
                         sb.Insert(0, ary(1), 1)
-                        ' These replacements undo quoted-printable escapes. Removing "3D" turns
-                        ' "=3D" into "=", and "=" before a line break joins the two lines.
-                        sb.Replace("3D", "")
+                        ' These replacements undo quoted-printable escapes. "=3D" becomes "=",
+                        ' and "=" before a line break joins the two lines.
+                        sb.Replace("=3D", "=")
                         sb.Replace("=1B", ChrW(27))
                         sb.Replace("=" & vbCrLf, "")
                         sb.Replace("=20" & vbCrLf, " ")
@@ -341,6 +341,7 @@ Public Class Form2
                                         Dim FileInfo As New System.IO.StreamReader(Form1.orgStatus, System.Text.Encoding.GetEncoding(50220))
 
                                         Dim StatusT As String = FileInfo.ReadToEnd()
+                                        FileInfo.Close()
                                         Dim id As String = StatusT.Substring(0, 2)
                                         Dim crntN As String = StatusT.Substring(2, 2)
                                         Dim lastN As String = StatusT.Substring(5, 2)

@@ -43,12 +43,13 @@ Friend Class PowerState
     Public Sub PowerOn()
         Dim Retur As Boolean
         ' Unattended mode is requested before the power state changes so the device keeps running
-        ' meanwhile.
+        ' meanwhile, and released after it.
         Retur = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
         Dim Ret As Integer
         ' No state name is passed, so the flag alone selects the state, and POWER_FORCE applies
         ' it.
         Ret = SetSystemPowerState(Nothing, PowerStateFlags.POWER_STATE_ON, PowerRequirement.POWER_FORCE)
+        Retur = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub SystemReset()
