@@ -544,7 +544,7 @@ Public Class Form1
         'ReadMeを開く
         Dim psi As New System.Diagnostics.ProcessStartInfo()
         psi.FileName = ReadmePass
-        Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+        System.Diagnostics.Process.Start(psi)
     End Sub
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
@@ -577,7 +577,6 @@ Public Class Form1
         Dim sr As System.IO.StreamReader
         Dim sw As System.IO.StreamWriter
         Dim psi As System.Diagnostics.ProcessStartInfo
-        Dim p As System.Diagnostics.Process
         Try
             'XMLから記事を取得、保存
             For i = 0 To ListBox1.Items.Count
@@ -585,7 +584,7 @@ Public Class Form1
                 LinkURI = Uri.UnescapeDataString(Form2.GetXMLText("link", i))
                 ' Integer division, so i = 3 of 8 items gives 37. With an empty list, this
                 ' division by zero throws and is reported through the general handler.
-                PerCentage = CInt((i * 100) \ ListBox1.Items.Count)
+                PerCentage = (i * 100) \ ListBox1.Items.Count
                 StatusBar1.Text = "ダウンロードしています...(" & PerCentage & "%)"
                 StatusBar1.Refresh()
                 ' Fetched only when a link is present, category is empty, and both pubDate and
@@ -614,7 +613,7 @@ Public Class Form1
             If Form3.AutoDisconnect = True Then
                 psi = New System.Diagnostics.ProcessStartInfo()
                 psi.FileName = Disconnecter
-                p = System.Diagnostics.Process.Start(psi)
+                System.Diagnostics.Process.Start(psi)
             End If
             '完了
             MessageBox.Show("ダウンロードが完了しました。", "おしらせ", _
@@ -659,7 +658,7 @@ Public Class Form1
     Private Sub StatusBar_Multithread()
         Dim TaskNum As String = Thread.CurrentThread.Name
         Dim WriteDel As New Statusbar_Write(AddressOf Statusbar_WriteLine)
-        Dim ar As IAsyncResult = Me.BeginInvoke(WriteDel, New Object() {TaskNum})
+        Me.BeginInvoke(WriteDel, New Object() {TaskNum})
     End Sub
 
     Private Function Statusbar_WriteLine(ByVal str As String) As Integer

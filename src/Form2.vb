@@ -224,8 +224,7 @@ Public Class Form2
                                     If System.IO.File.Exists(Form1.WorkDir & "\" & filename) Then
                                         ' A Bitmap made from a path keeps that file open while the
                                         ' image is alive.
-                                        Dim img As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
-                                        PictureBox1.Image = img
+                                        PictureBox1.Image = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                     Else
                                         PictureBox1.Image = My.Resources.yareyare1
                                         PictFlag = False
@@ -235,8 +234,7 @@ Public Class Form2
                         Else
                             ' With UseWInfoAgent off, weather items always show the fixed
                             ' Form1.WeatherImg.
-                            Dim imgW As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WeatherImg))
-                            PictureBox1.Image = imgW
+                            PictureBox1.Image = New Bitmap(System.IO.Path.GetFullPath(Form1.WeatherImg))
                         End If
                         MenuItem4.Enabled = False
                     Case Is = "willcom" 'ウィルコムカテゴリーはDL・ブラウザ有効
@@ -260,7 +258,6 @@ Public Class Form2
                                 End If
                             Next
                         Next
-                        Dim strHTMLText As String = ""
                         '処理された実体ファイルがある場合
                         If (Form3.UseWInfoAgent = True) And System.IO.File.Exists(encloser) Then
                             contentFile = encloser
@@ -289,9 +286,8 @@ Public Class Form2
                         ' written.
                         ary2 = Split(sb.ToString(), "----", , vbTextCompare)
 
-                        Dim strHTML As String = ary2(0)
                         Dim sw As New System.IO.StreamWriter(Form1.ContentHtml, False, System.Text.Encoding.GetEncoding(932))
-                        sw.Write(strHTML)
+                        sw.Write(ary2(0))
                         sw.Close()
 
                         '画像等がある場合もある
@@ -310,7 +306,7 @@ Public Class Form2
                                 System.IO.File.Copy(Form1.ContentHtml, Form1.ContentHtml2, True)
                                 Dim startInfo As New System.Diagnostics.ProcessStartInfo()
                                 startInfo.FileName = Form1.ContentHtml2
-                                Dim p2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+                                System.Diagnostics.Process.Start(startInfo)
                             End If
                         End If
                         ' Leaves the handler here, so the text box, status label and other
@@ -332,8 +328,7 @@ Public Class Form2
                                 Else
                                     Dim filename As String = System.IO.Path.GetFileName(ImageUrlText1)
                                     If System.IO.File.Exists(Form1.WorkDir & "\" & filename) Then
-                                        Dim img As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
-                                        PictureBox1.Image = img
+                                        PictureBox1.Image = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                     ElseIf Form3.UseWInfoAgent Then 'W+INFO更新時のみ
                                         PictureBox1.Image = My.Resources.yareyare1
                                         PictFlag = False
@@ -383,8 +378,7 @@ Public Class Form2
                                             System.IO.FileMode.Create, System.IO.FileAccess.Write)
                                         fs.Write(img, 0, img.Length)
                                         fs.Close()
-                                        Dim imgw As Object = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
-                                        PictureBox1.Image = imgw
+                                        PictureBox1.Image = New Bitmap(System.IO.Path.GetFullPath(Form1.WorkDir & "\" & filename))
                                         PictFlag = True
                                     End If
                                 End If
@@ -461,9 +455,8 @@ Public Class Form2
             End If
             text.Insert(text.Length, "(" & link & ")", 1)
 
-            Dim shref As String = text.ToString
             'TextBoxに書き込む 
-            TextBox1.Text = shref
+            TextBox1.Text = text.ToString
 
         Catch ex As System.Xml.XmlException
             'デシリアライズに失敗した場合
@@ -528,13 +521,12 @@ Public Class Form2
             Dim enc As System.Text.Encoding = _
                 System.Text.Encoding.GetEncoding("Shift_JIS")
 
-            Dim fileUrl As String, strHTML As String
-            fileUrl = link
+            Dim strHTML As String
             ' Blocks the UI thread for 500 ms before the request.
             System.Threading.Thread.Sleep(500)
 
             Dim req As System.Net.WebRequest = _
-                System.Net.WebRequest.Create(fileUrl)
+                System.Net.WebRequest.Create(link)
             Dim res As System.Net.WebResponse = req.GetResponse()
             Dim stream As System.IO.Stream = res.GetResponseStream()
             Dim sr As New System.IO.StreamReader(stream, enc)
@@ -557,7 +549,7 @@ Public Class Form2
             If Form3.AutoDisconnect Then
                 Dim startInfo As New System.Diagnostics.ProcessStartInfo()
                 startInfo.FileName = Form1.Disconnecter
-                Dim p2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+                System.Diagnostics.Process.Start(startInfo)
             End If
 
         Catch ex As System.Xml.XmlException
@@ -596,8 +588,8 @@ Public Class Form2
             Exit Sub
         End If
         Dim startInfo As New System.Diagnostics.ProcessStartInfo()
-        startInfo.FileName = CStr(link)
-        Dim p2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+        startInfo.FileName = link
+        System.Diagnostics.Process.Start(startInfo)
     End Sub
 
     '詳細記事を元に戻す
@@ -606,7 +598,6 @@ Public Class Form2
         ' the full article can still be reopened by reselecting the item.
         Dim link As String = Nothing
         Dim text As New System.Text.StringBuilder()
-        Dim strHTML As String
         Dim index As Integer
         index = ComboBox1.SelectedIndex + 1
         text.Insert(text.Length, "【" & ComboBox1.SelectedItem.ToString & "】" & vbCrLf, 1)
@@ -621,9 +612,8 @@ Public Class Form2
             link = "この記事に日時情報はありません"
         End If
         text.Insert(text.Length, "(" & link & ")", 1)
-        strHTML = text.ToString
         'TextBoxに書き込む 
-        TextBox1.Text = strHTML
+        TextBox1.Text = text.ToString
         MenuItem6.Enabled = False
     End Sub
 
@@ -634,7 +624,7 @@ Public Class Form2
         Dim startInfo As New System.Diagnostics.ProcessStartInfo()
         'mailto:?subject=<件名>&body=<本文>を指定する
         startInfo.FileName = "mailto:" & "?subject=" & ComboBox1.SelectedItem.ToString & "&body=" & TextBox1.Text
-        Dim p2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+        System.Diagnostics.Process.Start(startInfo)
     End Sub
 
     'ブラウザで開きなおす
@@ -646,7 +636,7 @@ Public Class Form2
         System.IO.File.Copy(Form1.WorkDir & "\" & index & ".txt", Form1.DownloadCache, True)
         Dim startInfo As New System.Diagnostics.ProcessStartInfo()
         startInfo.FileName = Form1.DownloadCache
-        Dim p2 As System.Diagnostics.Process = System.Diagnostics.Process.Start(startInfo)
+        System.Diagnostics.Process.Start(startInfo)
     End Sub
 
     'http/https の絶対URLのみを返す（それ以外は空文字）
@@ -679,8 +669,7 @@ Public Class Form2
     'HTMLコンテンツの解析をする
     Private Sub HTMLConv(ByRef strHTML As String)
         Try
-            Dim FileText As String = strHTML
-            Dim SR As New System.IO.StringReader(FileText)
+            Dim SR As New System.IO.StringReader(strHTML)
             Dim str As String
             Dim TMP As String = vbCrLf
             Do While SR.Peek() > -1

@@ -163,10 +163,8 @@ Public Class Form3
             Dim xmlDoc As New System.Xml.XmlDocument
             xmlDoc.Load(fileName)
 
-            Dim xmlNode_root As Xml.XmlNode
             Dim xmlNode_add As Xml.XmlNode
 
-            xmlNode_root = xmlDoc("configuration")("appSettings")
             For Each xmlNode_add In xmlDoc("configuration")("appSettings")
                 If xmlNode_add.Name = "add" Then
 
@@ -262,7 +260,6 @@ Public Class Form3
             xmlDoc.Load(fileName)
 
             Dim xmlNode_child As System.Xml.XmlNode
-            Dim xmlNode_root As Xml.XmlNode = xmlDoc("configuration")("appSettings")
             For Each xmlNode_child In xmlDoc("configuration")("appSettings")
                 If xmlNode_child.Name = "add" Then
 
@@ -343,8 +340,8 @@ Public Class Form3
         ' and text box.
         Form1.ListBox1.Font = New Font(FontSelectFamily, FontSize1, FontStyle.Regular)
         Form1.StatusBar1.Font = New Font(FontSelectFamily, FontSize1, FontStyle.Regular)
-        Form2.ComboBox1.Font = New Font(FontSelectFamily.ToString, FontSize2, FontStyle.Regular)
-        Form2.TextBox1.Font = New Font(FontSelectFamily.ToString, FontSize2, FontStyle.Regular)
+        Form2.ComboBox1.Font = New Font(FontSelectFamily, FontSize2, FontStyle.Regular)
+        Form2.TextBox1.Font = New Font(FontSelectFamily, FontSize2, FontStyle.Regular)
 
     End Sub
 

@@ -41,22 +41,18 @@ Friend Class PowerState
     End Enum
 
     Public Sub PowerOn()
-        Dim Retur As Boolean
         ' Unattended mode is requested before the power state changes so the device keeps running
         ' meanwhile, and released after it.
-        Retur = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-        Dim Ret As Integer
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
         ' No state name is passed, so the flag alone selects the state, and POWER_FORCE applies
         ' it.
-        Ret = SetSystemPowerState(Nothing, PowerStateFlags.POWER_STATE_ON, PowerRequirement.POWER_FORCE)
-        Retur = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
+        SetSystemPowerState(Nothing, PowerStateFlags.POWER_STATE_ON, PowerRequirement.POWER_FORCE)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 0)
     End Sub
 
     Public Sub SystemReset()
-        Dim Retur As Boolean
-        Retur = PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
-        Dim Ret As Integer
-        Ret = SetSystemPowerState(Nothing, PowerStateFlags.POWER_STATE_RESET, PowerRequirement.POWER_FORCE)
+        PowerPolicyNotify(PPN_Message.PPN_UNATTENDEDMODE, 1)
+        SetSystemPowerState(Nothing, PowerStateFlags.POWER_STATE_RESET, PowerRequirement.POWER_FORCE)
     End Sub
 
 End Class
