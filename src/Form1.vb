@@ -66,7 +66,7 @@ Public Class Form1
     Public DownloadCache As String = WorkDir & "\dlcache.htm"
 
     ''' <summary>
-    ''' Armed by key value 131 so that the next Up/Down release jumps by Form3.XcrawlScrollAmount
+    ''' Armed by F20 so that the next Up/Down release jumps by Form3.XcrawlScrollAmount
     ''' instead of one step. Timer1 clears it 500 ms later.
     ''' </summary>
     Private XcrawlFlag As Boolean = False
@@ -314,7 +314,7 @@ Public Class Form1
                 e.Handled = True
         End Select
         Select Case e.KeyValue
-            Case 131
+            Case Keys.F20
                 '２つ目のAsteriskキー
                 If Form3.XcrawlScrollFlag = True Then
                     XcrawlFlag = True
@@ -340,7 +340,7 @@ Public Class Form1
                         ListBox1.SelectedIndex = ListBox1.Items.Count - 1
                     End If
                 End If
-                ' Any Up/Down release disarms the flag, so one 131 press gives at most one jump.
+                ' Any Up/Down release disarms the flag, so one F20 press gives at most one jump.
                 XcrawlFlag = False
                 e.Handled = True
             Case Keys.Up
@@ -356,7 +356,7 @@ Public Class Form1
                 e.Handled = True
         End Select
         Select Case e.KeyValue
-            Case 131
+            Case Keys.F20
                 ' As in KeyDown, only with XcrawlScrollFlag. Timer1 limits the window to 500 ms.
                 If Form3.XcrawlScrollFlag = True Then
                     XcrawlFlag = True

@@ -44,9 +44,9 @@ Public Class Form2
                 Next
                 e.Handled = True
             Case Keys.Back 'バックフォーカス移動（←）
-                For Each Target2 As Control In Me.Controls
-                    If Target2.Focused Then
-                        Me.SelectNextControl(Target2, False, True, True, True)
+                For Each Target As Control In Me.Controls
+                    If Target.Focused Then
+                        Me.SelectNextControl(Target, False, True, True, True)
                         Exit For
                     End If
                 Next
@@ -77,7 +77,7 @@ Public Class Form2
 
     Private Sub ComboBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBox1.KeyPress
         If Not Form3.RLChangeFlag Then
-            If e.KeyChar = Chr(13) Then
+            If e.KeyChar = ControlChars.Cr Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
             End If
@@ -145,10 +145,10 @@ Public Class Form2
             Case Keys.Down
                 XcrawlFlag = False
         End Select
-        ' A key-up with key value 131 arms the larger step for the next Up or Down, but only when
+        ' A key-up of F20 arms the larger step for the next Up or Down, but only when
         ' Form3.XcrawlScrollFlag is set.
         Select Case e.KeyValue
-            Case 131
+            Case Keys.F20
                 If Form3.XcrawlScrollFlag Then
                     XcrawlFlag = True
                 End If
@@ -157,7 +157,7 @@ Public Class Form2
 
 
     Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox1.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             ComboBox1.Focus()
         End If
 

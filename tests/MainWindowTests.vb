@@ -99,7 +99,7 @@ Public Class MainWindowTests
                 For Each key In {Keys.Up, Keys.Down, Keys.Left, Keys.Right, Keys.Right, Keys.Right, Keys.Left, Keys.Left, Keys.Left}
                     press(key)
                 Next
-                ' Key value 131 arms one jump by XcrawlScrollAmount for the next Up or Down.
+                ' F20 arms one jump by XcrawlScrollAmount for the next Up or Down.
                 For Each key In {Keys.F20, Keys.Down, Keys.Down, Keys.F20, Keys.Down, Keys.F20, Keys.Up, Keys.F20, Keys.Up}
                     press(key)
                 Next
