@@ -407,7 +407,7 @@ Public Class Form1
             If MessageBox.Show("記事ファイルが破損しているみたいです。" & _
            vbLf & "暫定的に修復して表示しますか？", "W+Infoトラブルシュータ", MessageBoxButtons.YesNo, MessageBoxIcon.Error, _
            MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
-                RepareXml()
+                RepairXml()
                 MessageBox.Show("記事を修復してみました。" & _
                "正確な記事を表示する為には、メニューからW+Infoを更新してください。", _
                "W+Infoトラブルシュータ", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -436,21 +436,21 @@ Public Class Form1
         Dim nodes As Xml.XmlNodeList = doc.SelectNodes("/rss/channel/item/title")
         Dim ss As String
         ListBox1.BeginUpdate()
-        Dim xmlDoc As Xml.XmlNode
-        For Each xmlDoc In nodes
-            ss = xmlDoc.InnerText
+        Dim node As Xml.XmlNode
+        For Each node In nodes
+            ss = node.InnerText
             'ASCIIを全角変換
             ss = ss.Replace("ｽﾎﾟｰﾂ", "スポーツ")
             ss = ss.Replace("ｺﾝﾃﾝﾂ", "コンテンツ")
             ListBox1.Items.Add(Uri.UnescapeDataString(ss))
             '同時に設定画面のコンボボックスにもタイトルを追加
             Form2.ComboBox1.Items.Add(Uri.UnescapeDataString(ss))
-        Next xmlDoc
+        Next node
         ListBox1.EndUpdate()
 
     End Sub
 
-    Private Sub RepareXml()
+    Private Sub RepairXml()
         'W+InfoのXMLに発生したエラーを修復する。
         'エラー文をそのまま切り捨てるのみ。
         'まず読み込み
@@ -459,15 +459,15 @@ Public Class Form1
         Dim vntSplitStrs As String()
         '全て読み込む
         Dim allTexts As String = sr.ReadToEnd()
-        Dim RepareText As String
+        Dim RepairText As String
         'HTTP/1.0までで切断
         vntSplitStrs = Split(allTexts, "HTTP/1.0", -1, CompareMethod.Text)
-        RepareText = vntSplitStrs(0)
+        RepairText = vntSplitStrs(0)
         sr.Close()
         '読み込み終了
         '書き出し開始
         sw = New System.IO.StreamWriter(XmlPass, False, System.Text.Encoding.GetEncoding(932))
-        sw.Write(RepareText)
+        sw.Write(RepairText)
         sw.Close()
     End Sub
 
@@ -666,17 +666,17 @@ Public Class Form1
         If NodeNum = (ListBox1.SelectedIndex + 1) Then
             'テストルーチン
             Dim nodes As Xml.XmlNodeList = doc.SelectNodes("/rss/channel/item[" & NodeNum & "]/description")
-            Dim xmlDoc As Xml.XmlNode
-            For Each xmlDoc In nodes
+            Dim node As Xml.XmlNode
+            For Each node In nodes
                 ' This edits the node inside doc. Visual Basic copies the ByRef result of StrConv
                 ' back into InnerText, so the stored description stays cut to 64 characters and
                 ' converted.
-                If xmlDoc.InnerText.Length > 64 Then
-                    xmlDoc.InnerText = xmlDoc.InnerText.Remove(64, xmlDoc.InnerText.Length - 64)
+                If node.InnerText.Length > 64 Then
+                    node.InnerText = node.InnerText.Remove(64, node.InnerText.Length - 64)
                 End If
-                StrConv(xmlDoc.InnerText)
-                StatusBar1.Text = xmlDoc.InnerText
-            Next xmlDoc
+                StrConv(node.InnerText)
+                StatusBar1.Text = node.InnerText
+            Next node
             Statusbar_WriteLine = StatusBar1.Text.Length
         End If
     End Function

@@ -208,12 +208,12 @@ Public Class Form2
                 Select Case node.InnerText
                     Case Is = "weather" '天気情報
                         If Form3.UseWInfoAgent Then '小画像がある
-                            Dim listeItem1 As System.Xml.XmlNodeList
-                            Dim nodeeItem1 As System.Xml.XmlNode
+                            Dim listItem1 As System.Xml.XmlNodeList
+                            Dim nodeItem1 As System.Xml.XmlNode
                             Dim ImageUrlText As String
-                            listeItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
-                            For Each nodeeItem1 In listeItem1
-                                ImageUrlText = Uri.UnescapeDataString(nodeeItem1.InnerText)
+                            listItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
+                            For Each nodeItem1 In listItem1
+                                ImageUrlText = Uri.UnescapeDataString(nodeItem1.InnerText)
                                 ' In VB, = Nothing is also true for an empty string, so an empty
                                 ' url element takes the placeholder path.
                                 If ImageUrlText = Nothing Then '小画像がない
@@ -240,16 +240,16 @@ Public Class Form2
                     Case Is = "willcom" 'ウィルコムカテゴリーはDL・ブラウザ有効
                         Dim contentFile As String = ""
                         Dim encloser As String = ""
-                        Dim listeItem1 As System.Xml.XmlNodeList
-                        Dim nodeeItem1 As System.Xml.XmlNode
+                        Dim listItem1 As System.Xml.XmlNodeList
+                        Dim nodeItem1 As System.Xml.XmlNode
 
                         encloser = Form1.Content
                         '拡張属性の解析
-                        listeItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/enclosure")
-                        For Each nodeeItem1 In listeItem1
-                            Dim attribues = nodeeItem1.Attributes
-                            For i = 1 To nodeeItem1.Attributes.Count
-                                Dim attribute = attribues(i - 1)
+                        listItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/enclosure")
+                        For Each nodeItem1 In listItem1
+                            Dim attributes = nodeItem1.Attributes
+                            For i = 1 To nodeItem1.Attributes.Count
+                                Dim attribute = attributes(i - 1)
                                 ' When several url attributes are present, the last non-empty one
                                 ' wins. Only its file name is kept, placed under WorkDir.
                                 If attribute.Name = "url" And Not attribute.InnerText = "" Then
@@ -316,12 +316,12 @@ Public Class Form2
                     Case Is = "" '空カテゴリー
                         Try
 
-                            Dim ListeItem1 As System.Xml.XmlNodeList
-                            Dim nodeeItem1 As System.Xml.XmlNode
+                            Dim ListItem1 As System.Xml.XmlNodeList
+                            Dim nodeItem1 As System.Xml.XmlNode
                             Dim ImageUrlText1 As String
-                            ListeItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
-                            For Each nodeeItem1 In ListeItem1
-                                ImageUrlText1 = Uri.UnescapeDataString(nodeeItem1.InnerText)
+                            ListItem1 = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/image/url")
+                            For Each nodeItem1 In ListItem1
+                                ImageUrlText1 = Uri.UnescapeDataString(nodeItem1.InnerText)
                                 If ImageUrlText1 = Nothing Then '小画像がない
                                     PictureBox1.Image = My.Resources.yareyare1
                                     PictFlag = False
@@ -333,10 +333,10 @@ Public Class Form2
                                         PictureBox1.Image = My.Resources.yareyare1
                                         PictFlag = False
                                     Else
-                                        Dim FileInfo As New System.IO.StreamReader(Form1.orgStatus, System.Text.Encoding.GetEncoding(50220))
+                                        Dim StatusReader As New System.IO.StreamReader(Form1.orgStatus, System.Text.Encoding.GetEncoding(50220))
 
-                                        Dim StatusT As String = FileInfo.ReadToEnd()
-                                        FileInfo.Close()
+                                        Dim StatusT As String = StatusReader.ReadToEnd()
+                                        StatusReader.Close()
                                         Dim id As String = StatusT.Substring(0, 2)
                                         Dim crntN As String = StatusT.Substring(2, 2)
                                         Dim lastN As String = StatusT.Substring(5, 2)
@@ -410,9 +410,9 @@ Public Class Form2
                     End If
                 Next
                 If orgText = "" Then '未対応
-                    Dim listeItem As System.Xml.XmlNodeList
-                    listeItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/description")
-                    For Each node In listeItem
+                    Dim listItem As System.Xml.XmlNodeList
+                    listItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/description")
+                    For Each node In listItem
                         link = node.InnerText
                     Next
                     Form1.StrConv(link)
@@ -430,9 +430,9 @@ Public Class Form2
                 ' enabled only on this path, where the file exists.
                 MenuItem11.Enabled = True
             Else
-                Dim listeItem As System.Xml.XmlNodeList
-                listeItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/description")
-                For Each node In listeItem
+                Dim listItem As System.Xml.XmlNodeList
+                listItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/description")
+                For Each node In listItem
                     link = node.InnerText
                 Next
                 Form1.StrConv(link)
@@ -654,14 +654,14 @@ Public Class Form2
     ''' when there is none.
     ''' </summary>
     Public Shared Function GetXMLText(ByVal item As String, ByVal index As Integer) As String
-        Dim listeItem As System.Xml.XmlNodeList
-        Dim nodeeItem As System.Xml.XmlNode
+        Dim listItem As System.Xml.XmlNodeList
+        Dim nodeItem As System.Xml.XmlNode
         Dim link = ""
         Form1.doc.XmlResolver = Nothing
         Form1.doc.Load(Form1.XmlPass)
-        listeItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/" & item)
-        For Each nodeeItem In listeItem
-            link = nodeeItem.InnerText
+        listItem = Form1.doc.SelectNodes("/rss/channel/item[" & index & "]/" & item)
+        For Each nodeItem In listItem
+            link = nodeItem.InnerText
         Next
         Return link
     End Function
